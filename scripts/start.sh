@@ -1,0 +1,29 @@
+#!/usr/bin/env bash
+# Builds the site and starts it: PostgreSQL with the schema, fastcgi-mono-server4 (stubs/ on its PATH) and nginx.
+set -euo pipefail
+root=$(cd "$(dirname "$0")/.." && pwd)
+port=${PORT:-8080}
+run=/tmp/hospital-insurance
+mkdir -p "$run"
+
+(cd "$root/src" && npm install --no-audit --no-fund --silent && dotnet build -nologo -v q)
+
+pg_ctlcluster 15 main start 2>/dev/null || true
+su postgres -c "psql -qtc \"SELECT 1 FROM pg_roles WHERE rolname = 'hospital'\"" | grep -q 1 ||
+  su postgres -c "psql -qc \"CREATE ROLE hospital LOGIN PASSWORD 'hospital'\""
+su postgres -c "psql -qtc \"SELECT 1 FROM pg_database WHERE datname = 'hospital'\"" | grep -q 1 ||
+  su postgres -c "createdb -O hospital hospital"
+PGPASSWORD=hospital psql -q -h 127.0.0.1 -U hospital hospital -f "$root/db/schema.sql"
+
+[ -f "$run/mono.pid" ] && kill "$(cat "$run/mono.pid")" 2>/dev/null && sleep 1
+MONO_IOMAP=all PATH="$root/stubs:$PATH" nohup fastcgi-mono-server4 /applications=/:"$root/src" \
+  /socket=tcp:127.0.0.1:9000 /printlog=true > "$run/mono.log" 2>&1 &
+echo $! > "$run/mono.pid"
+
+sed -e "s|@ROOT@|$root|g" -e "s|@RUN@|$run|g" -e "s|@PORT@|$port|g" "$root/scripts/nginx.conf" > "$run/nginx.conf"
+[ -f "$run/nginx.pid" ] && nginx -c "$run/nginx.conf" -s stop 2>/dev/null && sleep 1
+nginx -c "$run/nginx.conf"
+
+url="http://127.0.0.1:$port/Insurance/AddHospitalInsurance.aspx"
+for i in $(seq 1 60); do curl -fs -o /dev/null "$url" && break; sleep 2; done
+echo "$url"
