@@ -6,7 +6,7 @@ port=${PORT:-8080}
 run=/tmp/hospital-insurance
 mkdir -p "$run"
 
-(cd "$root/src" && npm install --no-audit --no-fund --silent && dotnet build -nologo -v q)
+(cd "$root/src" && npm install --no-audit --no-fund --silent && dotnet build -nologo -v q -clp:ErrorsOnly)
 
 pg_ctlcluster 15 main start 2>/dev/null || true
 su postgres -c "psql -qtc \"SELECT 1 FROM pg_roles WHERE rolname = 'hospital'\"" | grep -q 1 ||

@@ -195,7 +195,7 @@ Public Class AddHospitalInsurance
                         Else
                             If (DateTime.Compare(startDate, Date.Now) > 0) Then
                                 _genFun.RunScript(Me, "ShowError('Warning','Date of Birth should not be future date.');", False)
-                                CType(Lastitem.FindControl("txtExpDate"), HtmlControls.HtmlInputText).Focus()
+                                CType(Lastitem.FindControl("txtDOB"), HtmlControls.HtmlInputText).Focus()
                                 Exit Sub
                             End If
                         End If
@@ -226,7 +226,6 @@ Public Class AddHospitalInsurance
                         Next
 
                         'Self Check Condition
-                        If rprtHospInsurance.Items.Count > 0 Then
                             If hdnEditMode.Value <> "E" Then
                                 Row = dtTable.NewRow()
                                 iSlNo = iSlNo + 1
@@ -276,7 +275,6 @@ Public Class AddHospitalInsurance
                                     End If
                                 End If
                             End If
-                        End If
 
 
                         Lastitem = Nothing
@@ -380,7 +378,7 @@ Public Class AddHospitalInsurance
                             If (e.CommandArgument = CType(.Items(i).FindControl("lblRowNum"), Label).Text) Then
                                 Dim Lastitem As Control = rprtHospInsurance.Controls(rprtHospInsurance.Controls.Count - 1).Controls(0)
                                 If CType(rprtHospInsurance.Items(i).FindControl("hdnSave"), HtmlControls.HtmlInputHidden).Value = "1" Then
-                                    Dim InsSlno As String = CType(rprtHospInsurance.Items(i).FindControl("hdnInsSlno"), HtmlControls.HtmlInputHidden).Value
+                                    Dim InsSlno As String = hdnSlNo.Value
                                     dt = _InsuranceBLL.GetHospInsuranceDetailList(InsSlno, "")
                                     If dt.Select("HIN_USEDAMT>0").Length > 0 Then
                                         If CType(rprtHospInsurance.Items(i).FindControl("hdnCancel"), HtmlControls.HtmlInputHidden).Value = "N" Then
@@ -479,7 +477,7 @@ Public Class AddHospitalInsurance
                                 Row("DELETE") = CType(.Items(i).FindControl("hdnDelete"), HtmlControls.HtmlInputHidden).Value
                                 Row("SAVE") = CType(.Items(i).FindControl("hdnSave"), HtmlControls.HtmlInputHidden).Value
                                 If e.CommandArgument = CType(.Items(i).FindControl("lblRowNum"), Label).Text Then
-                                    Dim InsSlno As String = CType(rprtHospInsurance.Items(i).FindControl("hdnInsSlno"), HtmlControls.HtmlInputHidden).Value
+                                    Dim InsSlno As String = hdnSlNo.Value
                                     dt = _InsuranceBLL.GetHospInsuranceDetailList(InsSlno, "")
                                     If dt.Select("HIN_USEDAMT>0").Length > 0 Then
                                         If CType(rprtHospInsurance.Items(i).FindControl("lblPtNo"), Label).Text.Trim.Length > 0 Then
@@ -492,11 +490,10 @@ Public Class AddHospitalInsurance
                                         Exit Sub
                                     End If
                                     Row("DELETE") = 1
-                                Else
-                                    iSlNo = iSlNo + 1
-                                    Row("SlNo") = iSlNo
-                                    Session("Slno") = iSlNo
                                 End If
+                                iSlNo = iSlNo + 1
+                                Row("SlNo") = iSlNo
+                                Session("Slno") = iSlNo
                                 dtTable.Rows.Add(Row)
                             End If
                         Next

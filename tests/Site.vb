@@ -16,6 +16,7 @@ Public Class Site
     Public Fields As New Dictionary(Of String, String)
     Private Checkboxes As New List(Of String)
     Private Images As New List(Of String)
+    Private Disabled As New List(Of String)
 
     Public Sub Open(ByVal path As String)
         Read(client.GetAsync(BaseUrl & path).Result)
@@ -34,8 +35,9 @@ Public Class Site
         Return Fields(Name(suffix, Fields.Keys))
     End Function
 
+    ''' <summary>Types into a field; a disabled one is enabled first, as the page's scripts do.</summary>
     Public Sub SetValue(ByVal suffix As String, ByVal text As String)
-        Fields(Name(suffix, Fields.Keys)) = text
+        Fields(Name(suffix, Fields.Keys.Concat(Disabled))) = text
     End Sub
 
     Public Sub Check(ByVal suffix As String, ByVal checked As Boolean, Optional ByVal index As Integer = -1)
@@ -75,10 +77,11 @@ Public Class Site
     Private Sub Read(ByVal response As HttpResponseMessage)
         Url = response.RequestMessage.RequestUri
         Html = response.Content.ReadAsStringAsync().Result
-        Fields.Clear() : Checkboxes.Clear() : Images.Clear()
+        Fields.Clear() : Checkboxes.Clear() : Images.Clear() : Disabled.Clear()
         For Each tag As Match In Regex.Matches(Html, "<input[^>]*>")
             Dim field As String = Attr(tag.Value, "name")
-            If field = "" OrElse tag.Value.Contains("disabled=") Then Continue For
+            If field = "" Then Continue For
+            If tag.Value.Contains("disabled=") Then Disabled.Add(field) : Continue For
             Select Case Attr(tag.Value, "type")
                 Case "image" : Images.Add(field)
                 Case "checkbox"
