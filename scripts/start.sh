@@ -13,7 +13,7 @@ su postgres -c "psql -qtc \"SELECT 1 FROM pg_roles WHERE rolname = 'hospital'\""
   su postgres -c "psql -qc \"CREATE ROLE hospital LOGIN PASSWORD 'hospital'\""
 su postgres -c "psql -qtc \"SELECT 1 FROM pg_database WHERE datname = 'hospital'\"" | grep -q 1 ||
   su postgres -c "createdb -O hospital hospital"
-PGPASSWORD=hospital psql -q -h 127.0.0.1 -U hospital hospital -f "$root/db/schema.sql"
+PGPASSWORD=hospital PGOPTIONS="--client-min-messages=warning" psql -q -v ON_ERROR_STOP=1 -h 127.0.0.1 -U hospital hospital -f "$root/db/schema.sql"
 
 [ -f "$run/mono.pid" ] && kill "$(cat "$run/mono.pid")" 2>/dev/null && sleep 1
 MONO_IOMAP=all PATH="$root/stubs:$PATH" nohup fastcgi-mono-server4 /applications=/:"$root/src" \

@@ -121,7 +121,7 @@ Public Class Site
     Shared Sub New()
         Sql("INSERT INTO HOSPITAL VALUES ('TH1', 'Test Hospital', 3) ON CONFLICT DO NOTHING;" &
             "INSERT INTO PATIENT VALUES ('TP1', 'Test Patient One'), ('TP2', 'Test Patient Two') ON CONFLICT DO NOTHING;" &
-            "INSERT INTO RELATION VALUES ('TSP', 'Spouse') ON CONFLICT DO NOTHING;" &
+            "INSERT INTO RELATION VALUES ('TSP', 'Test Spouse') ON CONFLICT DO NOTHING;" &
             "INSERT INTO INSURANCE VALUES ('TIN', 'Test Insurer') ON CONFLICT DO NOTHING;" &
             "INSERT INTO POLICY VALUES ('TPO', 'TIN', 'Test Family Policy') ON CONFLICT DO NOTHING")
     End Sub

@@ -16,6 +16,30 @@ Namespace Cylaza.Mediware.CAS.Domain
                 "mh", If(mhCode, ""), "pt", If(ptNo, ""), "uq", If(uniqueNo, ""))
         End Function
 
+        Public Function GetInsuranceCompanyList() As DataTable
+            Return GetDataTable("SELECT IN_CODE, INC_DESC FROM INSURANCE ORDER BY INC_DESC")
+        End Function
+
+        Public Function GetPolicyList() As DataTable
+            Return GetDataTable("SELECT PO_CODE, POC_NAME FROM POLICY ORDER BY POC_NAME")
+        End Function
+
+        ''' <summary>Registers an insurance of hospital mhCode under uniqueNo; returns its INS_SLNO, or Nothing on failure.</summary>
+        Public Function InsertInsuranceRegistration(ByVal uniqueNo As String, ByVal mhCode As String, ByVal inCode As String, ByVal poCode As String,
+                                                    ByVal policyNo As String, ByVal validFrom As Date, ByVal validTo As Date) As Object
+            Try
+                Using cn As Npgsql.NpgsqlConnection = OpenConnection()
+                    Return NewCommand(cn, "INSERT INTO INSURANCE_REG (INC_INSUNIQUE, MH_CODE, IN_CODE, PO_CODE, INS_POLICYNO, IND_PFROM, IND_PTO)" &
+                                      " VALUES (@uq, @mh, @in, @po, @policy, @from, @to) RETURNING INS_SLNO",
+                                      "uq", uniqueNo, "mh", mhCode, "in", inCode, "po", poCode, "policy", policyNo,
+                                      "from", validFrom, "to", validTo).ExecuteScalar()
+                End Using
+            Catch ex As Exception
+                Call New Core.GenFunction().AddToLogFile("Method : InsertInsuranceRegistration , Exception: " & ex.Message, ex, "", "")
+                Return Nothing
+            End Try
+        End Function
+
     End Class
 
 End Namespace

@@ -14,6 +14,9 @@
     <link href="../css/EMRStyle.css" rel="stylesheet" type="text/css" />
     <link href="../CSS/NSStyle.css" rel="stylesheet" type="text/css" />
      <link href="../CSS/EMRPatientRecord.css" rel="stylesheet" type="text/css" />
+    <script src="../node_modules/jquery/dist/jquery.min.js" type="text/javascript"></script>
+    <script src="../node_modules/jquery-ui/dist/jquery-ui.min.js" type="text/javascript"></script>
+    <script src="AddHospitalInsurance.js" type="text/javascript"></script>
     <script type="text/javascript">
         if ('<%= HttpUtility.JavaScriptStringEncode(Request("Module")) %>' == "EMR" && '<%= HttpUtility.JavaScriptStringEncode(Request("ptno")) %>' != '') {
                 //    ptno = '<%= HttpUtility.JavaScriptStringEncode(Request("ptno")) %>'
@@ -158,6 +161,8 @@
                         <div id="div_RequisitionTable" style="overflow: hidden; border: 1px solid #DDD9D9; width: 100%; box-sizing: border-box; float: left; margin-top: 3px; height: 54%;">
                             <asp:Repeater ID="rprtHospInsurance" runat="server">
                                 <HeaderTemplate>
+                                    <table id="tblMembers" style="width: 100%;">
+                                    <tr><th>#</th><th>Patient No</th><th>Name</th><th>Gender</th><th>Date of Birth</th><th>Age</th><th>Dependent</th><th>Relation</th><th>Active</th><th></th></tr>
                                 </HeaderTemplate>
                                 <ItemTemplate>
                                     <tr>
@@ -266,6 +271,8 @@
 
                             <asp:Repeater ID="rprtHospInsuranceHistory" runat="server">
                                 <HeaderTemplate>
+                                    <table id="tblHistory" style="width: 100%;">
+                                    <tr><th>#</th><th>Date</th><th>Hospital</th><th>Policy No</th><th>Beneficiary</th><th>Address</th><th>Status</th><th>Premium</th><th>Max Limit</th><th>Used Amount</th><th></th></tr>
                                 </HeaderTemplate>
                                 <ItemTemplate>
                                     <tr>
@@ -342,6 +349,8 @@
                         <div style="max-height: 125px; min-height: 125px; overflow-y: auto;">
                             <asp:Repeater runat="server" ID="rptinsurancelist">
                                 <HeaderTemplate>
+                                    <table id="tblInsuranceList" style="width: 100%;">
+                                    <tr><th>#</th><th style="display: none;"></th><th>Insurance</th><th>Policy</th><th>Policy No</th><th>Valid To</th><th>Status</th><th class="notdocview"></th><th>Select</th></tr>
                                 </HeaderTemplate>
                                 <ItemTemplate>
                                     <tr>
