@@ -10,7 +10,12 @@ Public Class Site
     Public Const PagePath As String = "/Insurance/AddHospitalInsurance.aspx"
     Public Const Hospital As String = "TH1"
 
-    Private ReadOnly client As New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer})
+    Private ReadOnly client As HttpClient
+
+    ''' <summary>A new browser, or another page of sameSession's (a frame).</summary>
+    Public Sub New(Optional ByVal sameSession As Site = Nothing)
+        client = If(sameSession?.client, New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer}))
+    End Sub
     Public Html As String
     Public Url As Uri
     Public Fields As New Dictionary(Of String, String)
