@@ -15,8 +15,12 @@ su postgres -c "psql -qtc \"SELECT 1 FROM pg_database WHERE datname = 'hospital'
   su postgres -c "createdb -O hospital hospital"
 PGPASSWORD=hospital PGOPTIONS="--client-min-messages=warning" psql -q -v ON_ERROR_STOP=1 -h 127.0.0.1 -U hospital hospital -f "$root/db/schema.sql"
 
-[ -f "$run/mono.pid" ] && kill "$(cat "$run/mono.pid")" 2>/dev/null && sleep 1
-MONO_IOMAP=all PATH="$root/stubs:$PATH" nohup fastcgi-mono-server4 /applications=/:"$root/src" \
+if [ -f "$run/mono.pid" ] && kill "$(cat "$run/mono.pid")" 2>/dev/null; then
+  while kill -0 "$(cat "$run/mono.pid")" 2>/dev/null; do sleep 0.2; done
+fi
+# This script rebuilds and restarts the site; Mono's own file watcher would also restart the application, dropping its
+# sessions mid-request, whenever anything touches the attributes of a file in bin/ or web.config.
+MONO_IOMAP=all MONO_MANAGED_WATCHER=disabled PATH="$root/stubs:$PATH" nohup fastcgi-mono-server4 /applications=/:"$root/src" \
   /socket=tcp:127.0.0.1:9000 /printlog=true > "$run/mono.log" 2>&1 &
 echo $! > "$run/mono.pid"
 
