@@ -83,6 +83,8 @@ Public Class BrowserTests
         Message("Select any policy")
 
         Click("#btnInsurance")
+        ' New Insurance registers under the unique number that the dialog's list postback makes: wait for it, as a user waits for the list.
+        wait.Until(Function(d) d.FindElement(By.Id("hdnRandomNo")).GetAttribute("value") <> "")
         Click("#btnNewInsurance")
         driver.SwitchTo().Frame(Find("#Addpolicyop"))
         Click("#btnSave")
