@@ -750,6 +750,7 @@ Public Class AddHospitalInsurance
 
         Catch ex As Exception
             _genFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl(), ex, "", "")
+            _genFun.RunScript(Me, "ShowError('Error','Something went wrong.');", True)
         End Try
     End Sub
 
@@ -942,7 +943,7 @@ Public Class AddHospitalInsurance
                             _genFun.RunScript(Me, "ShowError('Warning','Error in dob..')", False)
                             Exit Sub
                         Else
-                            Row("Age") = Date.Now.Year - uFromDate.Year
+                            Row("Age") = Date.Now.Year - uFromDate.Year - If(uFromDate.AddYears(Date.Now.Year - uFromDate.Year) > Date.Today, 1, 0)
                         End If
                     End If
                 Next

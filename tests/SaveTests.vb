@@ -53,17 +53,27 @@ Public Class SaveTests
         refused("txtMobile", "98765", "Please enter a valid mobile number")
         refused("txtAdd1", "", "Enter beneficiary address ")
         refused("txtRemarks", "", "Please add beneficiary & dependent details")
+
+        Dim failed As Site = PageWithMembers(NewPolicy())
+        failed.SetValue("txtPremium", "abc")
+        failed.PostBack("btnSave")
+        Assert.Contains("ShowError('Error','Something went wrong.')", failed.Html)
     End Sub
 
     <Fact>
     Public Sub EditLoadsASavedInsuranceAndSavesItsChanges()
         Dim policy As String = NewPolicy()
-        Dim browser As Site = Saved(policy)
+        Dim browser As Site = PageWithMembers(policy)
+        browser.ClickImage("imgEdit", 1)
+        browser.SetValue("txtDOB", Date.Today.AddYears(-30).AddDays(1).ToString("dd/MM/yyyy", CultureInfo.InvariantCulture))
+        browser.ClickImage("imgFootEdit")
+        browser.PostBack("btnSave")
         EditSaved(browser, policy)
         Assert.Equal("Self Member", browser.Value("txtName"))
         Assert.Equal("9876543210", browser.Value("txtMobile"))
         Assert.Equal(2, browser.Count("imgEdit"))
-        Assert.Contains(">" & (Date.Now.Year - 1982) & "<", browser.Html)
+        ' The spouse turns 30 tomorrow.
+        Assert.Matches("lblAge[^>]*>29<", browser.Html)
 
         browser.ClickImage("imgDelete", 0)
         Assert.True(Warned(browser, "Cannot remove the benificary"))
