@@ -41,8 +41,4 @@ Namespace Cylaza.Mediware.CAS.Core
         Public Property HospitalDecimal As Integer
     End Class
 
-    ''' <summary>A store requisition; the page only creates it.</summary>
-    Public Class StoreNewRequisitionDto
-    End Class
-
 End Namespace

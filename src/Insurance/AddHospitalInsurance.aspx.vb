@@ -33,8 +33,7 @@ Public Class AddHospitalInsurance
 
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim GenFun As New GenFunction
-        GenFun.CheckSession()
+        _genFun.CheckSession()
         Try
             If Not Page.IsPostBack Then
                 hdnHocDecimal.Value = New InsuranceBLL().GetHospitalSettings().HospitalDecimal
@@ -121,16 +120,9 @@ Public Class AddHospitalInsurance
         Dim dtTable As New DataTable
         Dim Row As DataRow
         Dim iSlNo As Integer = 0
-        Dim startDate, ExpDate As DateTime
-        Dim pers As String = ""
+        Dim startDate As DateTime
         Try
-            Dim Relation, RelationValue, NewRelation As String
-            Dim NewDependent As String
-            Dim PtNo As String
-            Dim RowNum As String
-            Dim NewRowNum As String
-            Dim Max As Integer
-            Dim DOB, DOBValue, NewDOB As String
+            Dim DOB, NewDOB As String
             With dtTable
                 .Columns.Add("SlNo")
                 .Columns.Add("INS_SLNO")
@@ -265,9 +257,6 @@ Public Class AddHospitalInsurance
                                         Exit Sub
                                     End If
                                 Else
-                                    RelationValue = CType(Lastitem.FindControl("hdnFootSlNo"), HtmlControls.HtmlInputHidden).Value
-                                    PtNo = CType(Lastitem.FindControl("txtBPtNo"), HtmlControls.HtmlInputText).Value
-
                                     If dtTable.Select("PT_NO='" & CType(Lastitem.FindControl("txtBPtNo"), HtmlControls.HtmlInputText).Value & "' AND HDN_SLNO<>'" & CType(Lastitem.FindControl("hdnFootSlNo"), HtmlControls.HtmlInputHidden).Value & "' ").Count <> 0 Then
                                         _genFun.RunScript(Me, "ShowError('Warning','Already added patient');", False)
                                         CType(Lastitem.FindControl("txtBPtNo"), HtmlControls.HtmlInputText).Focus()
@@ -303,7 +292,7 @@ Public Class AddHospitalInsurance
                                         _genFun.RunScript(Me, "ShowError('Warning','Error in dob.');", False)
                                         Exit Sub
                                     Else
-                                        Row("DOB") = New GenFunction().GetDateString(startDate, "dd/MM/yyyy")
+                                        Row("DOB") = _genFun.GetDateString(startDate, "dd/MM/yyyy")
                                     End If
                                 End If
                                 Row("Age") = CType(.Items(i).FindControl("lblAge"), Label).Text
@@ -315,7 +304,6 @@ Public Class AddHospitalInsurance
                         End With
 
                         Dim footitem As Control = rprtHospInsurance.Controls(rprtHospInsurance.Controls.Count - 1).Controls(0)
-                        NewRowNum = CType(footitem.FindControl("hdnFootRowNum"), HtmlControls.HtmlInputHidden).Value
                         If dtTable.Select("SlNo='" & CType(footitem.FindControl("hdnFootRowNum"), HtmlControls.HtmlInputHidden).Value & "'").Count <> 0 Then
                             Row = dtTable.Select("SlNo='" & CType(footitem.FindControl("hdnFootRowNum"), HtmlControls.HtmlInputHidden).Value & "'").FirstOrDefault
                             hdnEditMode.Value = ""
@@ -355,7 +343,7 @@ Public Class AddHospitalInsurance
                                 _genFun.RunScript(Me, "ShowError('Warning','Error in dob.');", False)
                                 Exit Sub
                             Else
-                                Row("DOB") = New GenFunction().GetDateString(startDate, "dd/MM/yyyy")
+                                Row("DOB") = _genFun.GetDateString(startDate, "dd/MM/yyyy")
                             End If
                         End If
                         Row("Age") = CType(footitem.FindControl("txtAge"), HtmlControls.HtmlInputText).Value.Trim
@@ -374,7 +362,6 @@ Public Class AddHospitalInsurance
                     hdnEditMode.Value = "E"
                     With rprtHospInsurance
                         For i As Integer = 0 To rprtHospInsurance.Items.Count - 1
-                            RowNum = CType(.Items(i).FindControl("lblRowNum"), Label).Text
                             If (e.CommandArgument = CType(.Items(i).FindControl("lblRowNum"), Label).Text) Then
                                 Dim Lastitem As Control = rprtHospInsurance.Controls(rprtHospInsurance.Controls.Count - 1).Controls(0)
                                 If CType(rprtHospInsurance.Items(i).FindControl("hdnSave"), HtmlControls.HtmlInputHidden).Value = "1" Then
@@ -406,16 +393,13 @@ Public Class AddHospitalInsurance
                                 CType(Lastitem.FindControl("txtBName"), HtmlControls.HtmlInputText).Value = CType(rprtHospInsurance.Items(i).FindControl("lblName"), Label).Text
                                 CType(Lastitem.FindControl("txtBPtNo"), HtmlControls.HtmlInputText).Value = CType(rprtHospInsurance.Items(i).FindControl("lblPtNo"), Label).Text
                                 CType(Lastitem.FindControl("cmdGender"), HtmlControls.HtmlSelect).Value = CType(rprtHospInsurance.Items(i).FindControl("hdnGender"), HtmlControls.HtmlInputHidden).Value
-                                Relation = CType(rprtHospInsurance.Items(i).FindControl("hdnRelation"), HtmlControls.HtmlInputHidden).Value
-                                NewRelation = CType(rprtHospInsurance.Items(i).FindControl("lblRelation"), Label).Text
-                                NewDependent = CType(rprtHospInsurance.Items(i).FindControl("hdnDependent"), HtmlControls.HtmlInputHidden).Value
                                 NewDOB = CType(rprtHospInsurance.Items(i).FindControl("lblDOB"), Label).Text.Trim
 
                                 If Not _genFun.ConvertToDate(NewDOB, startDate, "dd/MM/yyyy") Then
                                     _genFun.RunScript(Me, "ShowError('Warning','Error in dob..');", False)
                                     Exit Sub
                                 Else
-                                    CType(Lastitem.FindControl("txtDOB"), HtmlControls.HtmlInputText).Value = New GenFunction().GetDateString(startDate, "dd/MM/yyyy")
+                                    CType(Lastitem.FindControl("txtDOB"), HtmlControls.HtmlInputText).Value = _genFun.GetDateString(startDate, "dd/MM/yyyy")
                                 End If
 
                                 CType(Lastitem.FindControl("txtAge"), HtmlControls.HtmlInputText).Value = CType(rprtHospInsurance.Items(i).FindControl("lblAge"), Label).Text
@@ -442,17 +426,10 @@ Public Class AddHospitalInsurance
             Select Case e.CommandName
                 'Delete Existing Row
                 Case "DeleteRow"
-                    Dim RowSlno As String = e.CommandArgument.ToString
-                    Dim RowNo As String
-                    Dim RowNoFromHidden As String
-                    Dim SaveCheck As String
-                    Dim Slno As Integer
                     With rprtHospInsurance
                         dtTable.Clear()
                         iSlNo = 0
                         For i As Integer = 0 To rprtHospInsurance.Items.Count - 1
-                            RowNo = CType(.Items(i).FindControl("lblRowNum"), Label).Text
-                            SaveCheck = CType(.Items(i).FindControl("hdnSave"), HtmlControls.HtmlInputHidden).Value
                             If (e.CommandArgument <> CType(.Items(i).FindControl("lblRowNum"), Label).Text) Or CType(rprtHospInsurance.Items(i).FindControl("hdnSave"), HtmlControls.HtmlInputHidden).Value = 1 Then
                                 Row = dtTable.NewRow
                                 Row("INS_SLNO") = CType(.Items(i).FindControl("hdnInsSlno"), HtmlControls.HtmlInputHidden).Value
@@ -469,7 +446,7 @@ Public Class AddHospitalInsurance
                                         _genFun.RunScript(Me, "ShowError('Warning','Error in dob.');", False)
                                         Exit Sub
                                     Else
-                                        Row("DOB") = New GenFunction().GetDateString(startDate, "dd/MM/yyyy")
+                                        Row("DOB") = _genFun.GetDateString(startDate, "dd/MM/yyyy")
                                     End If
                                 End If
                                 Row("Age") = CType(.Items(i).FindControl("lblAge"), Label).Text
@@ -528,20 +505,17 @@ Public Class AddHospitalInsurance
                     item = Nothing
             End Select
         Catch ex As Exception
-            _genFun = New GenFunction
             _genFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl(), ex, "", "")
-        Finally
         End Try
 
     End Sub
 
     Protected Function DateNullCheck(ByVal ObjDate As Object) As String
-        Dim GenFun As New GenFunction
         Dim DateValue As String
         If IsDBNull(ObjDate) Then
             DateValue = ""
         ElseIf TypeOf (ObjDate) Is Date Then
-            DateValue = GenFun.GetDateString(ObjDate, "dd/MM/yyyy")
+            DateValue = _genFun.GetDateString(ObjDate, "dd/MM/yyyy")
         ElseIf TypeOf (ObjDate) Is String Then
             If ObjDate <> "" Then
                 Dim startDate As DateTime
@@ -550,7 +524,7 @@ Public Class AddHospitalInsurance
                 If Not _genFun.ConvertToDate(DateString, startDate, "dd/MM/yyyy") Then
                     _genFun.RunScript(Me, "ShowError('Warning','Error in DOB.');", False)
                 Else
-                    DateValue = GenFun.GetDateString(startDate, "dd/MM/yyyy")
+                    DateValue = _genFun.GetDateString(startDate, "dd/MM/yyyy")
                 End If
             End If
         Else
@@ -561,13 +535,8 @@ Public Class AddHospitalInsurance
 
     Protected Sub btnInsuranceSelector_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnInsuranceSelector.ServerClick
         Try
-            Dim _bll As PharmacyBLL
-            Dim dt As DataTable = New DataTable()
-            Dim _intval As Boolean = False
-            Dim strFileName As String = ""
-            _bll = New PharmacyBLL()
             If hdnActiveUniqueNo.Value = "" Then
-                Dim r As Random = New Random()
+                Dim r As New Random()
                 hdnRandomNo.Value = DateTime.Now.ToString("yyMMddhhmmss") & r.Next(1, 1500).ToString().PadLeft(4, "0"c)
             End If
             GetInsurancelist("", Session("HoCode"), hdnRandomNo.Value, False, "")
@@ -579,7 +548,6 @@ Public Class AddHospitalInsurance
     Private Sub GetInsurancelist(ByVal ptno As String, ByVal mhcode As String, ByVal RandomValue As String, Optional ByVal flag As Boolean = False, Optional ByVal cuCode As String = "")
         Dim _bll As New PharmacyBLL
         Dim dt As New DataTable
-        Dim _intval As Boolean = False
         Try
             dt = _bll.GetInsuranceList(ptno, mhcode, RandomValue, "", "", "")
             If dt.Rows.Count > 0 Then
@@ -610,7 +578,6 @@ Public Class AddHospitalInsurance
     End Sub
 
     Protected Sub btbindinsurancegrid_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btbindinsurancegrid.ServerClick
-        Dim _intval As Boolean = True
         Try
             GetInsurancelist("", Session("HoCode"), hdnActiveUniqueNo.Value, False, "")
             _genFun.RunScript(Me, "  $('#divInsuranceOpen').dialog('open');", True)
@@ -674,7 +641,7 @@ Public Class AddHospitalInsurance
 
     Public Shared Function CheckPhoneNumber(strPhoneNumber As String) As Boolean
         Dim phone800 As String = "(\+91[\-\s])\(?([0-9]{3})\)?[-. ]?([0-9]{3})[-. ]?([0-9]{4})$"
-        Return If((strPhoneNumber IsNot Nothing), Regex.IsMatch(strPhoneNumber, phone800), False)
+        Return strPhoneNumber IsNot Nothing AndAlso Regex.IsMatch(strPhoneNumber, phone800)
     End Function
 
     Protected Sub btnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSave.ServerClick
@@ -723,7 +690,7 @@ Public Class AddHospitalInsurance
                     HospitalInsuranceDetail.RE_CODE = CType(.Items(i).FindControl("hdnRelation"), HtmlControls.HtmlInputHidden).Value
                     HospitalInsuranceDetail.HDC_CANCEL = CType(.Items(i).FindControl("hdnCancel"), HtmlControls.HtmlInputHidden).Value
                     HospitalInsuranceDetail.MH_CODE = Session("HoCode")
-                    udob = (CType(.Items(i).FindControl("lblDOB"), Label).Text)
+                    udob = CType(.Items(i).FindControl("lblDOB"), Label).Text
                     If udob <> "" Then
                         If Not _genFun.ConvertToDate(udob, ufromdate, "dd/MM/yyyy") Then
                             _genFun.RunScript(Me, "ShowError('Warning','Error in dob')", False)
@@ -757,7 +724,6 @@ Public Class AddHospitalInsurance
     Public Sub GetHospitalInsuranceHistory(Optional ByVal Flag As Boolean = False)
         Dim _InsuranceBLL As New InsuranceBLL
         Dim dt As New DataTable
-        Dim InsuranceHospital As New InsuranceHospitalDto
         Dim startDate, EndDate As DateTime
         Try
             If Not Flag Then
@@ -855,26 +821,12 @@ Public Class AddHospitalInsurance
     Public Sub RptrInsHospitalEdit(Slno As String)
         Dim _InsuranceBLL As New InsuranceBLL
         Dim dt As New DataTable
-        Dim dtTable As New DataTable
-        Dim storeRequisitionDto As New StoreNewRequisitionDto
-        Dim startDate As DateTime = New DateTime()
-        Dim iGSTotal As Double = 0.0
         Dim iSlNo As Integer = 0
-        Dim uFromDate As DateTime = New DateTime()
+        Dim uFromDate As DateTime
         Dim uUsedAmt As Double = 0.0
         Dim uDob As String
-        Dim dtCDSSStores As DataTable
-
-        Dim _bll As PharmacyBLL
         Dim Row As DataRow
-        Dim dtApp As New DataTable
-        Dim dtTemp As New DataTable
-        Dim _intval As Boolean = False
         Try
-            _bll = New PharmacyBLL()
-            dtCDSSStores = New DataTable()
-
-            _intval = False
             dt = _InsuranceBLL.GetHospInsuranceDetailList(Slno, "")
             If dt.Rows.Count > 0 Then
 
@@ -893,11 +845,11 @@ Public Class AddHospitalInsurance
                 txtAdd4.Value = If(IsDBNull(dt.Rows(0)("HIC_ADD4")), "", StrConv(CType(dt.Rows(0)("HIC_ADD4"), String), VbStrConv.ProperCase))
                 txtMobile.Value = If(IsDBNull(dt.Rows(0)("HIC_MOBILE")), "", CType(dt.Rows(0)("HIC_MOBILE"), String))
                 txtRemarks.Value = If(IsDBNull(dt.Rows(0)("HIC_REMARKS")), "", CType(dt.Rows(0)("HIC_REMARKS"), String))
-                iGSTotal = If(IsDBNull(dt.Rows(0)("HIN_USEDAMT")), 0, CType(dt.Rows(0)("HIN_USEDAMT"), Double))
+                uUsedAmt = If(IsDBNull(dt.Rows(0)("HIN_USEDAMT")), 0, CType(dt.Rows(0)("HIN_USEDAMT"), Double))
 
-                hdnUsedAmt.Value = iGSTotal
+                hdnUsedAmt.Value = uUsedAmt
 
-                If iGSTotal <> 0 Then
+                If uUsedAmt <> 0 Then
                     txtName.Disabled = True
                     txtAdd1.Disabled = True
                     txtAdd2.Disabled = True
