@@ -120,7 +120,7 @@ Public Class AddHospitalInsurance
         Dim dtTable As New DataTable
         Dim Row As DataRow
         Dim iSlNo As Integer = 0
-        Dim startDate As DateTime
+        Dim dobDate As DateTime
         Try
             Dim DOB, NewDOB As String
             With dtTable
@@ -181,11 +181,11 @@ Public Class AddHospitalInsurance
                         End If
 
                         DOB = CType(Lastitem.FindControl("txtDOB"), HtmlControls.HtmlInputText).Value.Trim
-                        If Not _genFun.ConvertToDate(DOB, startDate, "dd/MM/yyyy") Then
+                        If Not _genFun.ConvertToDate(DOB, dobDate, "dd/MM/yyyy") Then
                             _genFun.RunScript(Me, "ShowError('Warning','Error in date of birth.');", False)
                             Exit Sub
                         Else
-                            If (DateTime.Compare(startDate, Date.Now) > 0) Then
+                            If (DateTime.Compare(dobDate, Date.Now) > 0) Then
                                 _genFun.RunScript(Me, "ShowError('Warning','Date of Birth should not be future date.');", False)
                                 CType(Lastitem.FindControl("txtDOB"), HtmlControls.HtmlInputText).Focus()
                                 Exit Sub
@@ -288,11 +288,11 @@ Public Class AddHospitalInsurance
                                 Row("Gender") = CType(.Items(i).FindControl("hdnGender"), HtmlControls.HtmlInputHidden).Value
                                 DOB = CType(.Items(i).FindControl("lblDOB"), Label).Text.Trim
                                 If DOB <> "" Then
-                                    If Not _genFun.ConvertToDate(DOB, startDate, "dd/MM/yyyy") Then
+                                    If Not _genFun.ConvertToDate(DOB, dobDate, "dd/MM/yyyy") Then
                                         _genFun.RunScript(Me, "ShowError('Warning','Error in dob.');", False)
                                         Exit Sub
                                     Else
-                                        Row("DOB") = _genFun.GetDateString(startDate, "dd/MM/yyyy")
+                                        Row("DOB") = _genFun.GetDateString(dobDate, "dd/MM/yyyy")
                                     End If
                                 End If
                                 Row("Age") = CType(.Items(i).FindControl("lblAge"), Label).Text
@@ -339,11 +339,11 @@ Public Class AddHospitalInsurance
 
                         DOB = CType(footitem.FindControl("txtDOB"), HtmlControls.HtmlInputText).Value.Trim
                         If DOB <> "" Then
-                            If Not _genFun.ConvertToDate(DOB, startDate, "dd/MM/yyyy") Then
+                            If Not _genFun.ConvertToDate(DOB, dobDate, "dd/MM/yyyy") Then
                                 _genFun.RunScript(Me, "ShowError('Warning','Error in dob.');", False)
                                 Exit Sub
                             Else
-                                Row("DOB") = _genFun.GetDateString(startDate, "dd/MM/yyyy")
+                                Row("DOB") = _genFun.GetDateString(dobDate, "dd/MM/yyyy")
                             End If
                         End If
                         Row("Age") = CType(footitem.FindControl("txtAge"), HtmlControls.HtmlInputText).Value.Trim
@@ -395,11 +395,11 @@ Public Class AddHospitalInsurance
                                 CType(Lastitem.FindControl("cmdGender"), HtmlControls.HtmlSelect).Value = CType(rprtHospInsurance.Items(i).FindControl("hdnGender"), HtmlControls.HtmlInputHidden).Value
                                 NewDOB = CType(rprtHospInsurance.Items(i).FindControl("lblDOB"), Label).Text.Trim
 
-                                If Not _genFun.ConvertToDate(NewDOB, startDate, "dd/MM/yyyy") Then
+                                If Not _genFun.ConvertToDate(NewDOB, dobDate, "dd/MM/yyyy") Then
                                     _genFun.RunScript(Me, "ShowError('Warning','Error in dob..');", False)
                                     Exit Sub
                                 Else
-                                    CType(Lastitem.FindControl("txtDOB"), HtmlControls.HtmlInputText).Value = _genFun.GetDateString(startDate, "dd/MM/yyyy")
+                                    CType(Lastitem.FindControl("txtDOB"), HtmlControls.HtmlInputText).Value = _genFun.GetDateString(dobDate, "dd/MM/yyyy")
                                 End If
 
                                 CType(Lastitem.FindControl("txtAge"), HtmlControls.HtmlInputText).Value = CType(rprtHospInsurance.Items(i).FindControl("lblAge"), Label).Text
@@ -442,11 +442,11 @@ Public Class AddHospitalInsurance
                                 Row("Gender") = CType(.Items(i).FindControl("hdnGender"), HtmlControls.HtmlInputHidden).Value
                                 DOB = CType(.Items(i).FindControl("lblDOB"), Label).Text.Trim
                                 If DOB <> "" Then
-                                    If Not _genFun.ConvertToDate(DOB, startDate, "dd/MM/yyyy") Then
+                                    If Not _genFun.ConvertToDate(DOB, dobDate, "dd/MM/yyyy") Then
                                         _genFun.RunScript(Me, "ShowError('Warning','Error in dob.');", False)
                                         Exit Sub
                                     Else
-                                        Row("DOB") = _genFun.GetDateString(startDate, "dd/MM/yyyy")
+                                        Row("DOB") = _genFun.GetDateString(dobDate, "dd/MM/yyyy")
                                     End If
                                 End If
                                 Row("Age") = CType(.Items(i).FindControl("lblAge"), Label).Text
@@ -518,13 +518,13 @@ Public Class AddHospitalInsurance
             DateValue = _genFun.GetDateString(ObjDate, "dd/MM/yyyy")
         ElseIf TypeOf (ObjDate) Is String Then
             If ObjDate <> "" Then
-                Dim startDate As DateTime
+                Dim dobDate As DateTime
                 Dim DateString As String
                 DateString = CType(ObjDate, String)
-                If Not _genFun.ConvertToDate(DateString, startDate, "dd/MM/yyyy") Then
+                If Not _genFun.ConvertToDate(DateString, dobDate, "dd/MM/yyyy") Then
                     _genFun.RunScript(Me, "ShowError('Warning','Error in DOB.');", False)
                 Else
-                    DateValue = _genFun.GetDateString(startDate, "dd/MM/yyyy")
+                    DateValue = _genFun.GetDateString(dobDate, "dd/MM/yyyy")
                 End If
             End If
         Else
@@ -640,15 +640,15 @@ Public Class AddHospitalInsurance
     End Function
 
     Public Shared Function CheckPhoneNumber(strPhoneNumber As String) As Boolean
-        Dim phone800 As String = "(\+91[\-\s])\(?([0-9]{3})\)?[-. ]?([0-9]{3})[-. ]?([0-9]{4})$"
-        Return strPhoneNumber IsNot Nothing AndAlso Regex.IsMatch(strPhoneNumber, phone800)
+        Dim mobilePattern As String = "(\+91[\-\s])\(?([0-9]{3})\)?[-. ]?([0-9]{3})[-. ]?([0-9]{4})$"
+        Return strPhoneNumber IsNot Nothing AndAlso Regex.IsMatch(strPhoneNumber, mobilePattern)
     End Function
 
     Protected Sub btnSave_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSave.ServerClick
         Dim _InsuranceBLL As New InsuranceBLL
         Dim InsuranceHospital As New InsuranceHospitalDto
         Dim HospitalInsuranceDetail As InsuranceHospitalDetailDto
-        Dim ufromdate As DateTime
+        Dim uDobDate As DateTime
         Dim udob As String
 
         Try
@@ -692,11 +692,11 @@ Public Class AddHospitalInsurance
                     HospitalInsuranceDetail.MH_CODE = Session("HoCode")
                     udob = CType(.Items(i).FindControl("lblDOB"), Label).Text
                     If udob <> "" Then
-                        If Not _genFun.ConvertToDate(udob, ufromdate, "dd/MM/yyyy") Then
+                        If Not _genFun.ConvertToDate(udob, uDobDate, "dd/MM/yyyy") Then
                             _genFun.RunScript(Me, "ShowError('Warning','Error in dob')", False)
                             Exit Sub
                         Else
-                            HospitalInsuranceDetail.HDD_DOB = ufromdate
+                            HospitalInsuranceDetail.HDD_DOB = uDobDate
                         End If
                     End If
                     HospitalInsuranceDetail.INS_DELETE = CType(.Items(i).FindControl("hdnDelete"), HtmlControls.HtmlInputHidden).Value
@@ -822,7 +822,7 @@ Public Class AddHospitalInsurance
         Dim _InsuranceBLL As New InsuranceBLL
         Dim dt As New DataTable
         Dim iSlNo As Integer = 0
-        Dim uFromDate As DateTime
+        Dim uDobDate As DateTime
         Dim uUsedAmt As Double = 0.0
         Dim uDob As String
         Dim Row As DataRow
@@ -891,11 +891,11 @@ Public Class AddHospitalInsurance
                     End If
                     uDob = Row("DOB")
                     If uDob <> "" Then
-                        If Not _genFun.ConvertToDate(uDob, uFromDate, "dd/MM/yyyy") Then
+                        If Not _genFun.ConvertToDate(uDob, uDobDate, "dd/MM/yyyy") Then
                             _genFun.RunScript(Me, "ShowError('Warning','Error in dob..')", False)
                             Exit Sub
                         Else
-                            Row("Age") = Date.Now.Year - uFromDate.Year - If(uFromDate.AddYears(Date.Now.Year - uFromDate.Year) > Date.Today, 1, 0)
+                            Row("Age") = Date.Now.Year - uDobDate.Year - If(uDobDate.AddYears(Date.Now.Year - uDobDate.Year) > Date.Today, 1, 0)
                         End If
                     End If
                 Next
